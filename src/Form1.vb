@@ -256,19 +256,19 @@ Public Class Form1
                                 lngRecCount = arrTlogRcd(RECCOUNTER_H)
 
                             Else
+                                ' TRANNBR_H holds 38, the same index as RECCOUNTER_T, which
+                                ' also makes index 13 safe to read below.
+                                If UBound(arrTlogRcd) < TRANNBR_H Then
+                                    strError = "Record #" & lngTlogR & " is corrupt."
+                                    GoTo NextTlog
+                                End If
+                                If Not IsNumeric(arrTlogRcd(RECCOUNTER_T)) _
+                                        Or arrTlogRcd(RECCOUNTER_T) = "0" Then
+                                    strError = "Invalid record count '" & arrTlogRcd(RECCOUNTER_T) _
+                                        & "' at record #" & lngTlogR & "."
+                                    GoTo NextTlog
+                                End If
                                 If Not CheckExceptions(lngStore) Then
-                                    ' TRANNBR_H holds 38, the same index as RECCOUNTER_T, which
-                                    ' also makes index 13 safe to read below.
-                                    If UBound(arrTlogRcd) < TRANNBR_H Then
-                                        strError = "Record #" & lngTlogR & " is corrupt."
-                                        GoTo NextTlog
-                                    End If
-                                    If Not IsNumeric(arrTlogRcd(RECCOUNTER_T)) _
-                                            Or arrTlogRcd(RECCOUNTER_T) = "0" Then
-                                        strError = "Invalid record count '" & arrTlogRcd(RECCOUNTER_T) _
-                                            & "' at record #" & lngTlogR & "."
-                                        GoTo NextTlog
-                                    End If
                                     'PB 24050 - Make sure orig_trans_date year isn't too far in the past or future
                                     'in case it's year 1900, 2015, etc.
                                     Dim dtOrigTransDate As DateTime
@@ -290,10 +290,8 @@ Public Class Form1
                                             GoTo NextTlog
                                         End If
                                     End If
-                                    lngRecCount = arrTlogRcd(RECCOUNTER_T)
-                                Else
-                                    lngRecCount = arrTlogRcd(RECCOUNTER_H)
                                 End If
+                                lngRecCount = arrTlogRcd(RECCOUNTER_T)
                             End If
                             ' The header counts as record 1 of the transaction, and lngRecCount
                             ' includes both header and trailer. With a count of 4, the header is
@@ -381,6 +379,10 @@ Public Class Form1
                     'transactions. We only use their SKUs, and we parse them as longs.
                     Select Case strTlogRcdType
                         Case 30
+                            If UBound(arrTlogRcd) < 6 Then
+                                strError = "Record #" & lngTlogR & " is corrupt."
+                                GoTo NextTlog
+                            End If
                             Dim strSKU As String = arrTlogRcd(6)
                             If Not String.IsNullOrEmpty(strSKU) Then
                                 Dim lngSKU As Long = 0

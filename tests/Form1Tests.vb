@@ -91,13 +91,15 @@ Public Class Form1Tests
     End Sub
 
     <Fact>
-    Public Sub Start_ReadsExemptStoresThatSkipDateFileNameAndLongHeaderRules()
-        ' 20417 is listed on the stand-in share. Its header names store 00417 on register 3 with
-        ' the short layout, and all its dates are too old.
-        WriteTlog("Tlog20417.001", R("10", "00417", "3", "5", OLD, "", "", "", "", "3"),
+    Public Sub Start_ReadsExemptStoresThatSkipDateFileNameAndOrigDateRules()
+        ' 20417 is listed on the stand-in share. Its header names store 00417 on register 3, with
+        ' a bad orig_trans_date, and all its dates are too old. A header that is short of the
+        ' count in field 38 is still corrupt.
+        WriteTlog("Tlog20417.001", R("10", "00417", "3", "5", OLD) & StrDup(9, vbTab) & "someday" & StrDup(25, vbTab) & "3",
                   R("20", "00417", "3", "5", OLD), R("99", "00417", "3", "5", OLD))
+        WriteTlog("Tlog20417.002", R("10", "00417", "3", "6", OLD), R("99", "00417", "3", "6", OLD))
 
-        Assert.Equal({"", "*** Good Tlog 'Tlog20417.001' (3)"}, Validate(strFolder))
+        Assert.Equal({"", "*** Bad Tlog 'Tlog20417.002' Record #1 is corrupt.", "*** Good Tlog 'Tlog20417.001' (3)"}, Validate(strFolder))
     End Sub
 
     <Fact>
@@ -163,6 +165,7 @@ Public Class Form1Tests
         {{LongHeader("someday", "2")}, "Invalid orig_trans_date 'someday' at record #1."},
         {{Header("4"), Rec("20"), Rec("99")}, "Unexpected transaction trailer at record #3 for transaction header at record #1."},
         {{Rec("20")}, "Expected transaction header at record #1."},
+        {{Header("3"), Rec("30", "")}, "Record #2 is corrupt."},
         {{Header("2"), Rec("20")}, "Expected transaction trailer at record #2 for transaction header at record #1."},
         {{Header("3"), R("20", "101", "0", "1", D)}, "Store number 101 at record #2 does not match store number 00101 at header record #1."},
         {{Header("3"), R("20", "00101", "1", "1", D)}, "Register number 1 at record #2 does not match register number 0 at header record #1."},
