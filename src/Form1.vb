@@ -68,18 +68,14 @@ Public Class Form1
         ' These are the index positions in the array
         ' (which begin at 0).
 
-        Dim RECTYPE As Long
-        Dim STORE As Long
-        Dim TRANNBR_H As Long
+        Dim DATETRAN As Long
         Dim RECCOUNTER_H As Long
         Dim RECCOUNTER_T As Long
 
 
-        RECTYPE = 4             ' Record type
-        STORE = 9               ' Store #
-        TRANNBR_H = 38          ' Transaction # (for header and trailer records)
-        RECCOUNTER_H = 9        ' Record counter (for header records only)
-        RECCOUNTER_T = 38       ' Record counter (for trailer records only)
+        DATETRAN = 4            ' Transaction date
+        RECCOUNTER_H = 9        ' Record counter (for headers of register 0)
+        RECCOUNTER_T = 38       ' Record counter (for headers of other registers)
 
         ' Change to the correct drive and path.
         Try
@@ -149,7 +145,7 @@ Public Class Form1
                     End If
 
                     ' Make sure we have a valid field count.
-                    If UBound(arrTlogRcd) < RECTYPE Then
+                    If UBound(arrTlogRcd) < DATETRAN Then
                         strError = "Record #" & lngTlogR & " is corrupt."
                         GoTo NextTlog
                     End If
@@ -177,7 +173,7 @@ Public Class Form1
 
                     ' Validate date.
                     blnInvalidDate = False
-                    strDateTran = arrTlogRcd(4)
+                    strDateTran = arrTlogRcd(DATETRAN)
                     ' The date field must parse and also have the fixed layout nnnn-nn-nn
                     ' nn:nn:nn. That is 19 characters, with separators at positions 5, 8, 11, 14
                     ' and 17.
@@ -237,13 +233,11 @@ Public Class Form1
                             lngHeaderR = lngTlogR
                             strRegisterH = arrTlogRcd(2)
                             strTranH = arrTlogRcd(3)
-                            strDateTranH = arrTlogRcd(4)
+                            strDateTranH = arrTlogRcd(DATETRAN)
                             ' A register of 0 carries its record count at index 9 (RECCOUNTER_H).
                             ' Other registers carry it at index 38 (RECCOUNTER_T).
                             If strRegisterH = 0 Then
-                                ' STORE holds 9, the same index as RECCOUNTER_H, so this bound
-                                ' covers the count read below.
-                                If UBound(arrTlogRcd) < STORE Then
+                                If UBound(arrTlogRcd) < RECCOUNTER_H Then
                                     strError = "Record #" & lngTlogR & " is corrupt."
                                     GoTo NextTlog
                                 End If
@@ -256,9 +250,8 @@ Public Class Form1
                                 lngRecCount = arrTlogRcd(RECCOUNTER_H)
 
                             Else
-                                ' TRANNBR_H holds 38, the same index as RECCOUNTER_T, which
-                                ' also makes index 13 safe to read below.
-                                If UBound(arrTlogRcd) < TRANNBR_H Then
+                                ' This bound also makes index 13 safe to read below.
+                                If UBound(arrTlogRcd) < RECCOUNTER_T Then
                                     strError = "Record #" & lngTlogR & " is corrupt."
                                     GoTo NextTlog
                                 End If
