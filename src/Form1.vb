@@ -448,7 +448,7 @@ NextTlog:
     ''' </summary>
     Public Function ImportExceptions()
 
-        Dim AL As String
+        Dim strExceptionRcd As String
         Dim hFile As Long
         Dim lngCounter As Long
         Dim strError As String = ""
@@ -470,12 +470,12 @@ NextTlog:
         lngCounter = 0
 
         Do Until EOF(hFile) = True
-            AL = LineInput(hFile)
-            If Mid(AL, 1, 1) = ";" Then
+            strExceptionRcd = LineInput(hFile)
+            If Mid(strExceptionRcd, 1, 1) = ";" Then
                 GoTo NextRecord
             End If
-            If Not Len(AL) = 5 Or Not IsNumeric(AL) Then
-                strError = "Invalid Store #'" & AL & "' found in the Exceptions File."
+            If Not Len(strExceptionRcd) = 5 Or Not IsNumeric(strExceptionRcd) Then
+                strError = "Invalid Store #'" & strExceptionRcd & "' found in the Exceptions File."
                 MsgBox(strError, MsgBoxStyle.Critical)
                 FileClose(hFile)
                 Me.Close()
@@ -486,7 +486,7 @@ NextTlog:
             ReDim Preserve arrExceptions(lngCounter)
             ' The entry is stored as a Long, so "01234" is kept as 1234 and matches store 1234
             ' from a file name.
-            arrExceptions(lngCounter) = AL
+            arrExceptions(lngCounter) = strExceptionRcd
             lngCounter = lngCounter + 1
 NextRecord:
         Loop
@@ -499,7 +499,7 @@ NextRecord:
     ''' This is a linear numeric scan. When no exceptions were loaded, every store is treated as not
     ''' exempt.
     ''' </summary>
-    Public Function CheckExceptions(ByVal strStore As Long) As Boolean
+    Public Function CheckExceptions(ByVal lngStore As Long) As Boolean
 
         ' Set the initial value.
         CheckExceptions = False
@@ -510,7 +510,7 @@ NextRecord:
 
         Dim counter As Integer
         For counter = 0 To UBound(arrExceptions)
-            If arrExceptions(counter) = strStore Then
+            If arrExceptions(counter) = lngStore Then
                 CheckExceptions = True
                 Exit For
             End If
