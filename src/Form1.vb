@@ -13,10 +13,8 @@ Public Class Form1
     End Sub
 
     Private Sub cmdBrowseTlogPath_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdBrowseTlogPath.Click
-        Dim dialogRtn As DialogResult
-        dialogRtn = dialogBrowseFolder.ShowDialog()
         ' The path is only replaced when the dialog returns OK.
-        If dialogRtn = Windows.Forms.DialogResult.OK Then
+        If dialogBrowseFolder.ShowDialog() = Windows.Forms.DialogResult.OK Then
             txtTlogPath.Text = dialogBrowseFolder.SelectedPath
         End If
 
@@ -391,7 +389,7 @@ Public Class Form1
 
                 ' After the loop this holds the last record's type, so the file has to end on a
                 ' trailer. Any earlier error jumps past this check.
-                If CDbl(strTlogRcdType) <> 99 Then
+                If strTlogRcdType <> 99 Then
                     strError = "Expected transaction trailer before end-of-file."
                 End If
 
