@@ -205,8 +205,7 @@ Public Class Form1
 
                     ' Check for proper header/trailer sequence.
                     Select Case strTlogRcdType
-                        ' The two-digit type text is compared numerically, so "10" matches 10. The
-                        ' earlier IsNumeric check keeps this conversion from failing.
+                        ' The Case values are compared as text, so the type "10" matches 10.
                         Case 10  ' Header record
                             ' A nonzero counter means the previous transaction never got its
                             ' trailer.
