@@ -443,7 +443,7 @@ NextTlog:
     ''' Lines beginning with ";" are skipped. Every other line must be exactly five numeric
     ''' characters. Any bad line closes the form without loading the rest.
     ''' </summary>
-    Public Function ImportExceptions()
+    Public Sub ImportExceptions()
 
         Dim strExceptionRcd As String
         Dim hFile As Long
@@ -461,7 +461,7 @@ NextTlog:
         If Not strError = "" Then
             MsgBox(strError, MsgBoxStyle.Critical)
             Me.Close()
-            Exit Function
+            Exit Sub
         End If
 
         lngCounter = 0
@@ -476,7 +476,7 @@ NextTlog:
                 MsgBox(strError, MsgBoxStyle.Critical)
                 FileClose(hFile)
                 Me.Close()
-                Exit Function
+                Exit Sub
             End If
             ' The array grows by one for each accepted entry. It stays Nothing if the file holds
             ' no entries.
@@ -490,7 +490,7 @@ NextRecord:
 
         FileClose(hFile)
 
-    End Function
+    End Sub
 
     ''' <summary>
     ''' This is a linear numeric scan. When no exceptions were loaded, every store is treated as not
